@@ -576,7 +576,7 @@ Public Class BOMGiaoDichDienThoai
 
         strSQL = TableName & "_Insert"
         DBComm.CommandText = strSQL
-        DBComm.Parameters.Add("@mvarID", mvarID)
+        DBComm.Parameters.Add("@mvarID", mvarID).Direction = ParameterDirection.InputOutput
         bNewRecord = True
         DBComm.Connection = DBWork
         DBComm.CommandType = CommandType.StoredProcedure
