@@ -1031,8 +1031,8 @@ Public Class BOMColGiaoDichDienThoai
         Try
             For Each mObj In Me
                 mObj.Delete(IsAccess)
-                Me.Remove(mObj)
             Next
+            Me.RemoveAll()
 
             Delete = True
         Catch ex As Exception

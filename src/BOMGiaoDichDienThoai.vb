@@ -407,10 +407,10 @@ Public Class BOMGiaoDichDienThoai
             mvarBiGoi = txtBiGoi.Text.Trim
             mvarThoiGianGoi = txtThoiGianGoi.Text.Trim
             mvarTrungKe = txtTrungKe.Text.Trim
-            mvarTien = CDbl(IIf(txtTien.Text.Trim <> "", CDbl(txtTien.Text.Trim), 0))
-            mvarKieuCuoc = CInt(IIf(txtKieuCuoc.Text.Trim <> "", CInt(txtKieuCuoc.Text.Trim), 0))
+            mvarTien = CDbl(If(txtTien.Text.Trim <> "", CDbl(txtTien.Text.Trim), 0))
+            mvarKieuCuoc = CInt(If(txtKieuCuoc.Text.Trim <> "", CInt(txtKieuCuoc.Text.Trim), 0))
             mvarBuuCucDen = txtBuuCucDen.Text.Trim
-            mvarCapDo = CInt(IIf(txtCapDo.Text.Trim <> "", CInt(txtCapDo.Text.Trim), 0))
+            mvarCapDo = CInt(If(txtCapDo.Text.Trim <> "", CInt(txtCapDo.Text.Trim), 0))
             ' TGTN is always set to the current time here; the text in txtTGTN is never read back.
             mvarTGTN = Now
             Return True
@@ -881,6 +881,11 @@ Public Class BOMGiaoDichDienThoai
         End Try
     End Function
 
+    ' The text that a combo box shows for this call.
+    Public Overrides Function ToString() As String
+        Return mvarChuGoi
+    End Function
+
 #End Region
 
 #Region "Copy Object"
@@ -898,6 +903,24 @@ Public Class BOMGiaoDichDienThoai
             Copy = New BOMGiaoDichDienThoai
 
             With Copy
+                .Parent = mvarParent
+                .NgayThang = mvarNgayThang
+                .ChuGoi = mvarChuGoi
+                .BiGoi = mvarBiGoi
+                .ThoiGianGoi = mvarThoiGianGoi
+                .TrungKe = mvarTrungKe
+                .Tien = mvarTien
+                .KieuCuoc = mvarKieuCuoc
+                .BuuCucDen = mvarBuuCucDen
+                .NguoiDung = mvarNguoiDung
+                .CapDo = mvarCapDo
+                .TGTN = mvarTGTN
+                .DBWork = DBWork
+                .ACCWork = ACCWork
+                .DataIOMethod = DataIOMethod
+                .TableName = TableName
+                .Title = Title
+                .ReportFileName = mvarReportFileName
                 ' IsSave writes the new object at once. IsAccess chooses the Access Save overload
                 ' instead of the SQL Server one.
                 .ID = 0

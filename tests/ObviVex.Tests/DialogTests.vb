@@ -26,4 +26,19 @@ Public Class DialogTests
         Assert.Equal({True, True, True, False}, taken)
     End Sub
 
+    <Fact>
+    Public Sub EmptiedAmountBoxReadsAsZero()
+        Dim o As New BOMGiaoDichDienThoai With {.Tien = 50, .BuuCucDen = "HN"}
+        Using d As New Dialogs(Sub(f)
+                                   Dialogs.Field(f, "txtTien").Text = ""
+                                   Dialogs.Field(f, "txtBuuCucDen").Text = "DN"
+                                   Dialogs.Click(f, "cmdOk")
+                               End Sub)
+            Assert.True(o.Show())
+            Assert.Empty(d.Leftovers)
+        End Using
+        Assert.Equal(0.0, o.Tien)
+        Assert.Equal("DN", o.BuuCucDen)
+    End Sub
+
 End Class

@@ -2,6 +2,7 @@ Imports ObviVex
 
 ' The list and the list views, needing no database.
 Public Class ListTests
+    Inherits NoMessageBoxes
 
     Private Shared Function NewCall(ByVal ChuGoi As String, ByVal Tien As Double, Optional ByVal Parent As Integer = 0) As BOMGiaoDichDienThoai
         Dim o As New BOMGiaoDichDienThoai
@@ -95,6 +96,17 @@ Public Class ListTests
         Assert.Equal("Add New...", lv.Items(0).Text)
         Assert.Equal("BNH_ADDNEW", lv.Items(0).Tag)
         Assert.Equal({"101", "102"}, {lv.Items(1).SubItems(1).Text, lv.Items(2).SubItems(1).Text})
+    End Sub
+
+    <Fact>
+    Public Sub ComboBoxShowsTheCallers()
+        Dim col As New BOMColGiaoDichDienThoai
+        col.Add(NewCall("101", 1000))
+        col.Add(NewCall("102", 2000))
+        Dim cb As New ComboBox
+        cb.Items.Add("old")
+        Assert.True(col.ShowToComboBox(cb))
+        Assert.Equal({"101", "102"}, cb.Items.Cast(Of Object)().Select(Function(i) cb.GetItemText(i)))
     End Sub
 
 End Class

@@ -4,6 +4,7 @@ Imports ObviVex
 
 ' The SQL Server jobs, with DBWork opened on the stand-in.
 Public Class SqlTests
+    Inherits NoMessageBoxes
 
     Private ReadOnly mDb As SqlConnection = Db.Open()
 
@@ -153,6 +154,22 @@ Public Class SqlTests
         Assert.True(col.Delete())
         Assert.Equal(0, col.Count)
         Assert.Equal({0, 0}, {Stored(a.ID), Stored(b.ID)})
+    End Sub
+
+    <Fact>
+    Public Sub CopyGivesANewCallWithTheSameValues()
+        Dim o = Saved(NewCall("218", 71))
+        Dim c = o.Copy()
+        Assert.Equal(0, c.ID)
+        Assert.Equal({CObj(71), o.NgayThang, "218", "0903218", "00:02:15", "T2", 1234.5, 3, "HN", 2, o.TGTN},
+                     {CObj(c.Parent), c.NgayThang, c.ChuGoi, c.BiGoi, c.ThoiGianGoi, c.TrungKe, c.Tien, c.KieuCuoc, c.BuuCucDen, c.CapDo, c.TGTN})
+
+        c = o.Copy(IsSave:=True)
+        Assert.NotEqual(0, c.ID)
+        Assert.NotEqual(o.ID, c.ID)
+        Dim back As New BOMGiaoDichDienThoai With {.ID = c.ID, .DBWork = mDb}
+        back.Load()
+        Assert.Equal({CObj(71), "218", "0903218", 1234.5}, {CObj(back.Parent), back.ChuGoi, back.BiGoi, back.Tien})
     End Sub
 
 End Class
