@@ -49,7 +49,7 @@ Partial Class frmGiaoDichDienThoai
       'cmdCancel
       '
       Me.cmdCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
-      Me.cmdCancel.Location = New System.Drawing.Point(452, 147)
+      Me.cmdCancel.Location = New System.Drawing.Point(369, 350)
       Me.cmdCancel.Name = "cmdCancel"
       Me.cmdCancel.Size = New System.Drawing.Size(80, 25)
       Me.cmdCancel.TabIndex = 5
@@ -57,7 +57,7 @@ Partial Class frmGiaoDichDienThoai
       '
       'cmdOk
       '
-      Me.cmdOk.Location = New System.Drawing.Point(373, 147)
+      Me.cmdOk.Location = New System.Drawing.Point(281, 350)
       Me.cmdOk.Name = "cmdOk"
       Me.cmdOk.Size = New System.Drawing.Size(80, 25)
       Me.cmdOk.TabIndex = 4
@@ -66,7 +66,7 @@ Partial Class frmGiaoDichDienThoai
       'cmdNone
       '
       Me.cmdNone.DialogResult = System.Windows.Forms.DialogResult.None
-      Me.cmdNone.Location = New System.Drawing.Point(510, 147)
+      Me.cmdNone.Location = New System.Drawing.Point(457, 350)
       Me.cmdNone.Name = "cmdNone"
       Me.cmdNone.Size = New System.Drawing.Size(80, 25)
       Me.cmdNone.Text = "&Dõng"
@@ -74,7 +74,7 @@ Partial Class frmGiaoDichDienThoai
       'cmdPrint
       '
       Me.cmdPrint.DialogResult = System.Windows.Forms.DialogResult.None
-      Me.cmdPrint.Location = New System.Drawing.Point(100, 147)
+      Me.cmdPrint.Location = New System.Drawing.Point(20, 350)
       Me.cmdPrint.Name = "cmdPrint"
       Me.cmdPrint.Size = New System.Drawing.Size(80, 25)
       Me.cmdPrint.Text = "&In"
@@ -82,14 +82,14 @@ Partial Class frmGiaoDichDienThoai
       'lblNgayThang
       '
       Me.lblNgayThang.AutoSize = True
-      Me.lblNgayThang.Location = New System.Drawing.Point(37, 42)
+      Me.lblNgayThang.Location = New System.Drawing.Point(37, 15)
       Me.lblNgayThang.Name = "lblNgayThang"
       Me.lblNgayThang.Size = New System.Drawing.Size(87, 19)
       Me.lblNgayThang.Text = "NgayThang"
       '
       'txtNgayThang
       '
-      Me.txtNgayThang.Location = New System.Drawing.Point(147, 40)
+      Me.txtNgayThang.Location = New System.Drawing.Point(147, 12)
       Me.txtNgayThang.MaxLength = 15
       Me.txtNgayThang.Name = "txtNgayThang"
       Me.txtNgayThang.Size = New System.Drawing.Size(116, 23)
@@ -99,14 +99,14 @@ Partial Class frmGiaoDichDienThoai
       'lblChuGoi
       '
       Me.lblChuGoi.AutoSize = True
-      Me.lblChuGoi.Location = New System.Drawing.Point(37, 42)
+      Me.lblChuGoi.Location = New System.Drawing.Point(37, 45)
       Me.lblChuGoi.Name = "lblChuGoi"
       Me.lblChuGoi.Size = New System.Drawing.Size(87, 19)
       Me.lblChuGoi.Text = "ChuGoi"
       '
       'txtChuGoi
       '
-      Me.txtChuGoi.Location = New System.Drawing.Point(147, 40)
+      Me.txtChuGoi.Location = New System.Drawing.Point(147, 42)
       Me.txtChuGoi.MaxLength = 10
       Me.txtChuGoi.Name = "txtChuGoi"
       Me.txtChuGoi.Size = New System.Drawing.Size(116, 23)
@@ -116,14 +116,14 @@ Partial Class frmGiaoDichDienThoai
       'lblBiGoi
       '
       Me.lblBiGoi.AutoSize = True
-      Me.lblBiGoi.Location = New System.Drawing.Point(37, 42)
+      Me.lblBiGoi.Location = New System.Drawing.Point(37, 75)
       Me.lblBiGoi.Name = "lblBiGoi"
       Me.lblBiGoi.Size = New System.Drawing.Size(87, 19)
       Me.lblBiGoi.Text = "BiGoi"
       '
       'txtBiGoi
       '
-      Me.txtBiGoi.Location = New System.Drawing.Point(147, 40)
+      Me.txtBiGoi.Location = New System.Drawing.Point(147, 72)
       Me.txtBiGoi.MaxLength = 20
       Me.txtBiGoi.Name = "txtBiGoi"
       Me.txtBiGoi.Size = New System.Drawing.Size(116, 23)
@@ -133,14 +133,14 @@ Partial Class frmGiaoDichDienThoai
       'lblThoiGianGoi
       '
       Me.lblThoiGianGoi.AutoSize = True
-      Me.lblThoiGianGoi.Location = New System.Drawing.Point(37, 42)
+      Me.lblThoiGianGoi.Location = New System.Drawing.Point(37, 105)
       Me.lblThoiGianGoi.Name = "lblThoiGianGoi"
       Me.lblThoiGianGoi.Size = New System.Drawing.Size(87, 19)
       Me.lblThoiGianGoi.Text = "ThoiGianGoi"
       '
       'txtThoiGianGoi
       '
-      Me.txtThoiGianGoi.Location = New System.Drawing.Point(147, 40)
+      Me.txtThoiGianGoi.Location = New System.Drawing.Point(147, 102)
       Me.txtThoiGianGoi.MaxLength = 10
       Me.txtThoiGianGoi.Name = "txtThoiGianGoi"
       Me.txtThoiGianGoi.Size = New System.Drawing.Size(116, 23)
@@ -150,14 +150,14 @@ Partial Class frmGiaoDichDienThoai
       'lblTrungKe
       '
       Me.lblTrungKe.AutoSize = True
-      Me.lblTrungKe.Location = New System.Drawing.Point(37, 42)
+      Me.lblTrungKe.Location = New System.Drawing.Point(37, 135)
       Me.lblTrungKe.Name = "lblTrungKe"
       Me.lblTrungKe.Size = New System.Drawing.Size(87, 19)
       Me.lblTrungKe.Text = "TrungKe"
       '
       'txtTrungKe
       '
-      Me.txtTrungKe.Location = New System.Drawing.Point(147, 40)
+      Me.txtTrungKe.Location = New System.Drawing.Point(147, 132)
       Me.txtTrungKe.MaxLength = 10
       Me.txtTrungKe.Name = "txtTrungKe"
       Me.txtTrungKe.Size = New System.Drawing.Size(116, 23)
@@ -167,14 +167,14 @@ Partial Class frmGiaoDichDienThoai
       'lblTien
       '
       Me.lblTien.AutoSize = True
-      Me.lblTien.Location = New System.Drawing.Point(37, 42)
+      Me.lblTien.Location = New System.Drawing.Point(37, 165)
       Me.lblTien.Name = "lblTien"
       Me.lblTien.Size = New System.Drawing.Size(87, 19)
       Me.lblTien.Text = "Tien"
       '
       'txtTien
       '
-      Me.txtTien.Location = New System.Drawing.Point(147, 40)
+      Me.txtTien.Location = New System.Drawing.Point(147, 162)
       Me.txtTien.MaxLength = 30
       Me.txtTien.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
       Me.txtTien.Name = "txtTien"
@@ -185,14 +185,14 @@ Partial Class frmGiaoDichDienThoai
       'lblKieuCuoc
       '
       Me.lblKieuCuoc.AutoSize = True
-      Me.lblKieuCuoc.Location = New System.Drawing.Point(37, 42)
+      Me.lblKieuCuoc.Location = New System.Drawing.Point(37, 195)
       Me.lblKieuCuoc.Name = "lblKieuCuoc"
       Me.lblKieuCuoc.Size = New System.Drawing.Size(87, 19)
       Me.lblKieuCuoc.Text = "KieuCuoc"
       '
       'txtKieuCuoc
       '
-      Me.txtKieuCuoc.Location = New System.Drawing.Point(147, 40)
+      Me.txtKieuCuoc.Location = New System.Drawing.Point(147, 192)
       Me.txtKieuCuoc.MaxLength = 30
       Me.txtKieuCuoc.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
       Me.txtKieuCuoc.Name = "txtKieuCuoc"
@@ -203,14 +203,14 @@ Partial Class frmGiaoDichDienThoai
       'lblBuuCucDen
       '
       Me.lblBuuCucDen.AutoSize = True
-      Me.lblBuuCucDen.Location = New System.Drawing.Point(37, 42)
+      Me.lblBuuCucDen.Location = New System.Drawing.Point(37, 225)
       Me.lblBuuCucDen.Name = "lblBuuCucDen"
       Me.lblBuuCucDen.Size = New System.Drawing.Size(87, 19)
       Me.lblBuuCucDen.Text = "BuuCucDen"
       '
       'txtBuuCucDen
       '
-      Me.txtBuuCucDen.Location = New System.Drawing.Point(147, 40)
+      Me.txtBuuCucDen.Location = New System.Drawing.Point(147, 222)
       Me.txtBuuCucDen.MaxLength = 30
       Me.txtBuuCucDen.Name = "txtBuuCucDen"
       Me.txtBuuCucDen.Size = New System.Drawing.Size(116, 23)
@@ -220,14 +220,14 @@ Partial Class frmGiaoDichDienThoai
       'lblNguoiDung
       '
       Me.lblNguoiDung.AutoSize = True
-      Me.lblNguoiDung.Location = New System.Drawing.Point(37, 42)
+      Me.lblNguoiDung.Location = New System.Drawing.Point(37, 255)
       Me.lblNguoiDung.Name = "lblNguoiDung"
       Me.lblNguoiDung.Size = New System.Drawing.Size(87, 19)
       Me.lblNguoiDung.Text = "NguoiDung"
       '
       'cboNguoiDung
       '
-      Me.cboNguoiDung.Location = New System.Drawing.Point(147, 40)
+      Me.cboNguoiDung.Location = New System.Drawing.Point(147, 252)
       Me.cboNguoiDung.Name = "cboNguoiDung"
       Me.cboNguoiDung.Size = New System.Drawing.Size(116, 23)
       Me.cboNguoiDung.TabIndex = 10
@@ -237,14 +237,14 @@ Partial Class frmGiaoDichDienThoai
       'lblCapDo
       '
       Me.lblCapDo.AutoSize = True
-      Me.lblCapDo.Location = New System.Drawing.Point(37, 42)
+      Me.lblCapDo.Location = New System.Drawing.Point(37, 285)
       Me.lblCapDo.Name = "lblCapDo"
       Me.lblCapDo.Size = New System.Drawing.Size(87, 19)
       Me.lblCapDo.Text = "CapDo"
       '
       'txtCapDo
       '
-      Me.txtCapDo.Location = New System.Drawing.Point(147, 40)
+      Me.txtCapDo.Location = New System.Drawing.Point(147, 282)
       Me.txtCapDo.MaxLength = 30
       Me.txtCapDo.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
       Me.txtCapDo.Name = "txtCapDo"
@@ -255,14 +255,14 @@ Partial Class frmGiaoDichDienThoai
       'lblTGTN
       '
       Me.lblTGTN.AutoSize = True
-      Me.lblTGTN.Location = New System.Drawing.Point(37, 42)
+      Me.lblTGTN.Location = New System.Drawing.Point(37, 315)
       Me.lblTGTN.Name = "lblTGTN"
       Me.lblTGTN.Size = New System.Drawing.Size(87, 19)
       Me.lblTGTN.Text = "TGTN"
       '
       'txtTGTN
       '
-      Me.txtTGTN.Location = New System.Drawing.Point(147, 40)
+      Me.txtTGTN.Location = New System.Drawing.Point(147, 312)
       Me.txtTGTN.MaxLength = 15
       Me.txtTGTN.Name = "txtTGTN"
       Me.txtTGTN.Size = New System.Drawing.Size(116, 23)
@@ -274,7 +274,7 @@ Partial Class frmGiaoDichDienThoai
       Me.AutoScaleBaseSize = New System.Drawing.Size(6, 16)
       Me.CancelButton = Me.cmdCancel
       Me.AcceptButton = Me.cmdOk
-      Me.ClientSize = New System.Drawing.Size(557, 194)
+      Me.ClientSize = New System.Drawing.Size(557, 390)
       Me.Controls.Add(Me.txtNgayThang)
       Me.Controls.Add(Me.lblNgayThang)
       Me.Controls.Add(Me.txtChuGoi)

@@ -99,8 +99,7 @@ Friend Class frmGiaoDichDienThoai
       Return True
 
 NhacNho:
-      ' The message title comes from Col, not from the current object.
-      MessageBox.Show(sMsg, Col.Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
+      MessageBox.Show(sMsg, Me.mObject.Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
       Return False
    End Function
    '-------------------------------------------------------------------------
@@ -208,6 +207,14 @@ NhacNho:
    '------------------------------------------------------
    Public Function PrepareControls() As Boolean
       Try
+         ' Without a list of users set by the caller, the users are loaded from mObject's database.
+         If mvarColNguoiDung Is Nothing Then
+            mvarColNguoiDung = New BSColNguoiDung
+            mvarColNguoiDung.DBWork = Me.mObject.DBWork
+            mvarColNguoiDung.DataIOMethod = Me.mObject.DataIOMethod
+            mvarColNguoiDung.LoadAll()
+         End If
+         mvarColNguoiDung.ShowToComboBox(cboNguoiDung)
          Return True
       Catch ex As Exception
          MessageBox.Show(ex.Message.ToString(), Me.mObject.Title, MessageBoxButtons.OK, MessageBoxIcon.Error)

@@ -1,8 +1,16 @@
 Imports System.Reflection
+Imports BLData60
+Imports BNH_SECURYTY05
 Imports ObviVex
 
-' The call dialog under a display, opened as a host opens it.
+' The call dialog under a display, opened as a host opens it, with its users on the stand-in.
 Public Class DialogTests
+
+    Private ReadOnly mDb As SqlConnection = Db.Open()
+
+    Private Function NewCall() As BOMGiaoDichDienThoai
+        Return New BOMGiaoDichDienThoai With {.DBWork = mDb, .Title = "Calls", .Tien = 50, .BuuCucDen = "HN"}
+    End Function
 
     Private Shared Function KeyTaken(ByVal box As Control, ByVal key As Char) As Boolean
         Dim e As New KeyPressEventArgs(key)
@@ -10,25 +18,52 @@ Public Class DialogTests
         Return Not e.Handled
     End Function
 
+    ' Types a call into the dialog, picks the user "admin" when asked, and clicks OK.
+    Private Shared Sub Enter(ByVal f As Form, ByVal ChuGoi As String, ByVal PickUser As Boolean)
+        Dialogs.Field(f, "txtChuGoi").Text = ChuGoi
+        Dialogs.Field(f, "txtBiGoi").Text = "0912" & ChuGoi
+        Dialogs.Field(f, "txtTien").Text = "2500"
+        If PickUser Then
+            Dim cbo = CType(Dialogs.Field(f, "cboNguoiDung"), ComboBox)
+            cbo.SelectedIndex = cbo.FindStringExact("admin")
+        End If
+        Dialogs.Click(f, "cmdOk")
+    End Sub
+
     <Fact>
-    Public Sub NumericBoxesTakeOnlyNumberKeys()
+    Public Sub CancelTakesNothingAndNumberBoxesTakeOnlyNumberKeys()
         Dim taken As New List(Of Boolean)
         Dim sep As Char = Globalization.NumberFormatInfo.CurrentInfo.NumberDecimalSeparator(0)
+        Dim o = NewCall()
         Using New Dialogs(Sub(f)
                               Dim box = Dialogs.Field(f, "txtTien")
                               For Each key As Char In {"7"c, sep, ChrW(Keys.Back), "x"c}
                                   taken.Add(KeyTaken(box, key))
                               Next
+                              Dialogs.Field(f, "txtChuGoi").Text = "999"
                               Dialogs.Click(f, "cmdCancel")
                           End Sub)
-            Assert.False(New BOMGiaoDichDienThoai().Show())
+            Assert.False(o.Show())
         End Using
         Assert.Equal({True, True, True, False}, taken)
+        Assert.Equal("", o.ChuGoi)
+    End Sub
+
+    <Fact>
+    Public Sub OkTakesTheTypedValuesAndThePickedUser()
+        Dim o = NewCall()
+        Using d As New Dialogs(Sub(f) Enter(f, "501", True))
+            Assert.True(o.Show())
+            Assert.Empty(d.Leftovers)
+        End Using
+        Assert.Equal({"501", "0912501", "HN"}, {o.ChuGoi, o.BiGoi, o.BuuCucDen})
+        Assert.Equal(2500.0, o.Tien)
+        Assert.Equal({1, "admin"}, {CObj(o.NguoiDung.ID), o.NguoiDung.UserName})
     End Sub
 
     <Fact>
     Public Sub EmptiedAmountBoxReadsAsZero()
-        Dim o As New BOMGiaoDichDienThoai With {.Tien = 50, .BuuCucDen = "HN"}
+        Dim o = NewCall()
         Using d As New Dialogs(Sub(f)
                                    Dialogs.Field(f, "txtTien").Text = ""
                                    Dialogs.Field(f, "txtBuuCucDen").Text = "DN"
@@ -39,6 +74,49 @@ Public Class DialogTests
         End Using
         Assert.Equal(0.0, o.Tien)
         Assert.Equal("DN", o.BuuCucDen)
+    End Sub
+
+    <Fact>
+    Public Sub BadDateShowsTheMessageAndKeepsTheDialogOpen()
+        Dim o = NewCall()
+        Dim title As String = Nothing, stillOpen As Boolean
+        Using d As New Dialogs(Sub(f)
+                                   Dialogs.Field(f, "txtNgayThang").Text = "not a date"
+                                   Dialogs.Click(f, "cmdOk")
+                               End Sub,
+                               Sub(f)
+                                   title = f.Text
+                                   f.Close()
+                               End Sub,
+                               Sub(f)
+                                   stillOpen = Dialogs.Field(f, "txtNgayThang").Text = "not a date"
+                                   Dialogs.Click(f, "cmdCancel")
+                               End Sub)
+            Assert.False(o.Show())
+            Assert.Empty(d.Leftovers)
+        End Using
+        Assert.Equal("Calls", title)
+        Assert.True(stillOpen)
+    End Sub
+
+    <Fact>
+    Public Sub InputDataSavesEachCallEntered()
+        Dim user As New BSNguoiDung With {.ID = 1, .DBWork = mDb}
+        user.Load()
+        Dim col As New BOMColGiaoDichDienThoai With {.DBWork = mDb, .Title = "Calls", .NguoiDung = user,
+                                                     .DataIOMethod = BNHEnumData.BNHDatabeseIOMethod.Mixed}
+        Using d As New Dialogs(Sub(f) Enter(f, "601", True), Sub(f) Enter(f, "602", False), Sub(f) Dialogs.Click(f, "cmdNone"))
+            Assert.True(col.InputData(bIsSaveInput:=True))
+            Assert.Empty(d.Leftovers)
+        End Using
+        Dim calls = col.Cast(Of BOMGiaoDichDienThoai)().ToArray()
+        Assert.Equal({"601", "602"}, calls.Select(Function(o) o.ChuGoi))
+        For Each o In calls
+            Dim back As New BOMGiaoDichDienThoai With {.ID = o.ID, .DBWork = mDb}
+            back.Load()
+            Assert.Equal({o.ID, 1}, {back.ID, back.NguoiDung.ID})
+            Assert.Equal(o.ChuGoi, back.ChuGoi)
+        Next
     End Sub
 
 End Class
