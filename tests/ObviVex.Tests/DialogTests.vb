@@ -9,7 +9,7 @@ Public Class DialogTests
     Private ReadOnly mDb As SqlConnection = Db.Open()
 
     Private Function NewCall() As BOMGiaoDichDienThoai
-        Return New BOMGiaoDichDienThoai With {.DBWork = mDb, .Title = "Calls", .Tien = 50, .BuuCucDen = "HN"}
+        Return New BOMGiaoDichDienThoai With {.DBWork = mDb, .Title = "Calls", .Tien = 50, .BuuCucDen = "HN", .KieuCuoc = 3, .CapDo = 2}
     End Function
 
     Private Shared Function KeyTaken(ByVal box As Control, ByVal key As Char) As Boolean
@@ -73,7 +73,24 @@ Public Class DialogTests
             Assert.Empty(d.Leftovers)
         End Using
         Assert.Equal(0.0, o.Tien)
-        Assert.Equal("DN", o.BuuCucDen)
+        Assert.Equal({"DN", "3", "2"}, {o.BuuCucDen, CStr(o.KieuCuoc), CStr(o.CapDo)})
+    End Sub
+
+    <Fact>
+    Public Sub FocusedBoxIsHighlighted()
+        Dim seen As New List(Of String)
+        Using New Dialogs(Sub(f) Dialogs.Field(f, "txtChuGoi").Focus(),
+                          Sub(f)
+                              seen.Add(Dialogs.Field(f, "txtChuGoi").BackColor.Name)
+                              Dialogs.Field(f, "txtBiGoi").Focus()
+                          End Sub,
+                          Sub(f)
+                              seen.Add(Dialogs.Field(f, "txtChuGoi").BackColor.Name)
+                              Dialogs.Click(f, "cmdCancel")
+                          End Sub)
+            NewCall().Show()
+        End Using
+        Assert.Equal({"Yellow", "White"}, seen)
     End Sub
 
     <Fact>
@@ -117,6 +134,21 @@ Public Class DialogTests
             Assert.Equal({o.ID, 1}, {back.ID, back.NguoiDung.ID})
             Assert.Equal(o.ChuGoi, back.ChuGoi)
         Next
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseErrorsShowTheirMessageAndFail()
+        Dim titles As New List(Of String)
+        Dim close As Action(Of Form) = Sub(f)
+                                           titles.Add(f.Text)
+                                           f.Close()
+                                       End Sub
+        Using d As New Dialogs(close, close)
+            Assert.False(New BOMGiaoDichDienThoai("NO_TABLE") With {.DBWork = mDb, .Title = "Calls"}.Load())
+            Assert.False(New BOMColGiaoDichDienThoai("NO_TABLE") With {.DBWork = mDb, .Title = "List"}.LoadAll())
+            Assert.Empty(d.Leftovers)
+        End Using
+        Assert.Equal({"Calls", "List"}, titles)
     End Sub
 
 End Class

@@ -94,7 +94,9 @@ Public Class SqlTests
     Public Sub LoadAllGivesEveryCall()
         Dim a = Saved(NewCall("208")), b = Saved(NewCall("209"))
         Dim col = NewList()
-        Assert.True(col.LoadAll())
+        Dim prg As New ProgressBar With {.Value = 1}
+        Assert.True(col.LoadAll(prg))
+        Assert.Equal({col.Count, 0}, {prg.Maximum, prg.Value})
         Assert.Equal("208", col.FindByID(a.ID).ChuGoi)
         Assert.Equal("209", col.FindByID(b.ID).ChuGoi)
         Assert.Equal(CInt(Db.Scalar(mDb, "SELECT COUNT(*) FROM DATA_BOMGiaoDichDienThoai")), col.Count)
