@@ -60,7 +60,7 @@ Public Class TdsServer
 #Region "Scripts and statements"
 
     ' Runs a T-SQL script: its GO batches in turn, keeping each CREATE PROCEDURE for the calls.
-    Public Sub RunScript(ByVal text As String)
+    Private Sub RunScript(ByVal text As String)
         text = Regex.Replace(text, "--[^\r\n]*", "")
         For Each batch In Regex.Split(text, "^\s*GO\s*$", RegexOptions.Multiline Or RegexOptions.IgnoreCase)
             Dim m = Regex.Match(batch, "^\s*CREATE\s+PROC(?:EDURE)?\s+([\w.\[\]]+)(.*?)\bAS\b(.*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
