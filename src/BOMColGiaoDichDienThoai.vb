@@ -99,8 +99,8 @@ Public Class BOMColGiaoDichDienThoai
                 ' The Access layout keeps the ID in column 11. Columns 7 and 10 are not read.
                 .ID = IIf(Not IsDBNull(mRow(11)), mRow(11), 0)
 
-                .NgayThang = IIf(Not IsDBNull(mRow(0)), mRow(0), 0)
-                vntTime = IIf(Not IsDBNull(mRow(1)), mRow(1), 0)
+                .NgayThang = IIf(Not IsDBNull(mRow(0)), mRow(0), #1/1/1900#)
+                vntTime = IIf(Not IsDBNull(mRow(1)), mRow(1), #1/1/1900#)
                 ' Column 0 holds the date and column 1 the time. Only the hour, minute and second
                 ' of the time are added onto the date. For example, a time of 14:05:30 adds 14 h,
                 ' 5 min and 30 s. Any time already on the column 0 value stays and is added to.
@@ -267,14 +267,14 @@ Public Class BOMColGiaoDichDienThoai
             mRd.Close()
 
             ' prg is late bound. Any object with writable Maximum and Value members works, such as
-            ' a ProgressBar. It is set to the row count first and reset to 0 at the end.
+            ' a ProgressBar. It is set to the row count first and reset to 0 once all are loaded.
             If Not prg Is Nothing Then
                 prg.Maximum = mColRaw.Count
                 prg.Value = 0
             End If
             For Each objVal In mColRaw
                 'Calling GetObject method to loads Object
-                Me.GetObject(mObj, objVal)
+                If Not Me.GetObject(mObj, objVal) Then Exit Function
                 Me.Add(mObj)
                 If Not prg Is Nothing Then
                     prg.Value += 1
@@ -332,7 +332,7 @@ Public Class BOMColGiaoDichDienThoai
             '---Loop throught Temporary collection---------------------------------
             For Each objVal In mColRaw
                 'Calling GetObject method to loads Object
-                Me.GetObject(mObj, objVal, True)
+                If Not Me.GetObject(mObj, objVal, True) Then Exit Function
                 Me.Add(mObj)
                 mObj = Nothing
             Next
@@ -408,7 +408,7 @@ Public Class BOMColGiaoDichDienThoai
             '---Loop throught Temporary collection---------------------------------
             For Each objVal In mColRaw
                 'Calling GetObject method to loads Object
-                Me.GetObject(mObj, objVal)
+                If Not Me.GetObject(mObj, objVal) Then Exit Function
                 Me.Add(mObj)
 
                 If Not prg Is Nothing Then
@@ -466,7 +466,7 @@ Public Class BOMColGiaoDichDienThoai
             '---Loop throught Temporary collection---------------------------------
             For Each objVal In mColRaw
                 'Calling GetObject method to loads Object
-                Me.GetObject(mObj, objVal, True)
+                If Not Me.GetObject(mObj, objVal, True) Then Exit Function
                 Me.Add(mObj)
                 mObj = Nothing
             Next
@@ -520,7 +520,7 @@ Public Class BOMColGiaoDichDienThoai
             '---Loop throught Temporary collection---------------------------------
             For Each objVal In mColRaw
                 'Calling GetObject method to loads Object
-                Me.GetObject(mObj, objVal)
+                If Not Me.GetObject(mObj, objVal) Then Exit Function
                 Me.Add(mObj)
 
                 If Not prg Is Nothing Then
@@ -585,7 +585,7 @@ Public Class BOMColGiaoDichDienThoai
             '---Loop throught Temporary collection---------------------------------
             For Each objVal In mColRaw
                 'Calling GetObject method to loads Object
-                Me.GetObject(mObj, objVal)
+                If Not Me.GetObject(mObj, objVal) Then Exit Function
                 Me.Add(mObj)
                 If Not prg Is Nothing Then
                     prg.Value += 1
@@ -643,7 +643,7 @@ Public Class BOMColGiaoDichDienThoai
             '---Loop throught Temporary collection---------------------------------
             For Each objVal In mColRaw
                 'Calling GetObject method to loads Object
-                Me.GetObject(mObj, objVal, True)
+                If Not Me.GetObject(mObj, objVal, True) Then Exit Function
                 Me.Add(mObj)
                 mObj = Nothing
             Next
@@ -695,7 +695,7 @@ Public Class BOMColGiaoDichDienThoai
             '---Loop throught Temporary collection---------------------------------
             For Each objVal In mColRaw
                 'Calling GetObjectFromTelephone method to loads Object
-                Me.GetObjectFromTelephone(mObj, objVal)
+                If Not Me.GetObjectFromTelephone(mObj, objVal) Then Exit Function
                 Me.Add(mObj)
                 mObj = Nothing
             Next
@@ -747,7 +747,7 @@ Public Class BOMColGiaoDichDienThoai
             '---Loop throught Temporary collection---------------------------------
             For Each objVal In mColRaw
                 'Calling GetObject method to loads Object
-                Me.GetObject(mObj, objVal, True)
+                If Not Me.GetObject(mObj, objVal, True) Then Exit Function
                 Me.Add(mObj)
                 mObj = Nothing
             Next

@@ -441,7 +441,7 @@ Public Class BOMGiaoDichDienThoai
                 ' one: the ID is in column 11 and the call date in column 0. mvarParent,
                 ' mvarNguoiDung, mvarCapDo and mvarTGTN keep their current values on this path.
                 mvarID = CInt(IIf(myReader.IsDBNull(11), 0, myReader.GetValue(11)))
-                mvarNgayThang = CDate(IIf(myReader.IsDBNull(0), 0, myReader.GetValue(0)))
+                mvarNgayThang = CDate(IIf(myReader.IsDBNull(0), #1/1/1900#, myReader.GetValue(0)))
                 Dim Gio As String = CStr(IIf(myReader.IsDBNull(1), 0, myReader.GetValue(1)))
                 mvarChuGoi = CStr(IIf(myReader.IsDBNull(2), "", myReader.GetValue(2)))
                 mvarBiGoi = CStr(IIf(myReader.IsDBNull(3), "", myReader.GetValue(3)))
@@ -454,6 +454,7 @@ Public Class BOMGiaoDichDienThoai
             myReader.Close()
             Return True
         Catch ex As Exception
+            myReader.Close()
             MessageBox.Show(ex.Message.ToString, Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Function
@@ -485,6 +486,7 @@ Public Class BOMGiaoDichDienThoai
             mvarNguoiDung.Load()
             Return True
         Catch ex As Exception
+            myReader.Close()
             MessageBox.Show(ex.Message.ToString, Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Function
@@ -508,9 +510,9 @@ Public Class BOMGiaoDichDienThoai
             DBComm.Parameters.Add("@mvarID", mvarID)
             DBComm.CommandType = CommandType.StoredProcedure
             Dim myReader As SqlDataReader = DBComm.ExecuteReader
-            ' Returns True whenever the command runs, whether or not a row was found. With no row,
-            ' the fields keep their previous values.
-            GetObject(myReader)
+            ' Returns True whenever the command runs and GetObject reads the row, whether or not a
+            ' row was found. With no row, the fields keep their previous values.
+            If Not GetObject(myReader) Then Return False
             myReader = Nothing
             DBComm = Nothing
             Return True
@@ -548,7 +550,7 @@ Public Class BOMGiaoDichDienThoai
             DBComm.Parameters.Add("@mvarID", mvarID)
             DBComm.CommandType = CommandType.StoredProcedure
             Dim myReader As OleDbDataReader = DBComm.ExecuteReader
-            GetObject(myReader, True)
+            If Not GetObject(myReader, True) Then Return False
             myReader = Nothing
             DBComm = Nothing
             Return True

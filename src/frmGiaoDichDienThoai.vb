@@ -137,11 +137,14 @@ NhacNho:
          mvarObjCurrent.DataIOMethod = mvarCol.DataIOMethod
          mvarObjCurrent.TableName = mvarCol.TableName
          mvarObjCurrent.Title = mvarCol.Title
-         ' A logged-in user, when set, takes precedence over the collection's user.
-         If mvarUserLogin Is Nothing Then
-            mvarObjCurrent.NguoiDung = mvarCol.NguoiDung
-         Else
-            mvarObjCurrent.NguoiDung = mvarUserLogin
+         ' The user picked in the combo box is kept. With none picked, a logged-in user, when set,
+         ' takes precedence over the collection's user.
+         If cboNguoiDung.SelectedIndex < 0 Then
+            If mvarUserLogin Is Nothing Then
+               mvarObjCurrent.NguoiDung = mvarCol.NguoiDung
+            Else
+               mvarObjCurrent.NguoiDung = mvarUserLogin
+            End If
          End If
          mvarObjCurrent.ReportFileName = mvarCol.ReportFileName
          ' Save runs before Add, so an exception from Save leaves the call out of the list and the

@@ -118,9 +118,7 @@ Public Class DialogTests
 
     <Fact>
     Public Sub InputDataSavesEachCallEntered()
-        Dim user As New BSNguoiDung With {.ID = 1, .DBWork = mDb}
-        user.Load()
-        Dim col As New BOMColGiaoDichDienThoai With {.DBWork = mDb, .Title = "Calls", .NguoiDung = user,
+        Dim col As New BOMColGiaoDichDienThoai With {.DBWork = mDb, .Title = "Calls", .NguoiDung = New BSNguoiDung With {.ID = 2},
                                                      .DataIOMethod = BNHEnumData.BNHDatabeseIOMethod.Mixed}
         Using d As New Dialogs(Sub(f) Enter(f, "601", True), Sub(f) Enter(f, "602", False), Sub(f) Dialogs.Click(f, "cmdNone"))
             Assert.True(col.InputData(bIsSaveInput:=True))
@@ -128,11 +126,13 @@ Public Class DialogTests
         End Using
         Dim calls = col.Cast(Of BOMGiaoDichDienThoai)().ToArray()
         Assert.Equal({"601", "602"}, calls.Select(Function(o) o.ChuGoi))
-        For Each o In calls
-            Dim back As New BOMGiaoDichDienThoai With {.ID = o.ID, .DBWork = mDb}
+        ' The user picked in the box is kept; with none picked, the list's user is taken.
+        Dim users = {1, 2}
+        For i As Integer = 0 To 1
+            Dim back As New BOMGiaoDichDienThoai With {.ID = calls(i).ID, .DBWork = mDb}
             back.Load()
-            Assert.Equal({o.ID, 1}, {back.ID, back.NguoiDung.ID})
-            Assert.Equal(o.ChuGoi, back.ChuGoi)
+            Assert.Equal({calls(i).ID, users(i)}, {back.ID, back.NguoiDung.ID})
+            Assert.Equal(calls(i).ChuGoi, back.ChuGoi)
         Next
     End Sub
 
@@ -149,6 +149,31 @@ Public Class DialogTests
             Assert.Empty(d.Leftovers)
         End Using
         Assert.Equal({"Calls", "List"}, titles)
+    End Sub
+
+    <Fact>
+    Public Sub UnreadableRowFailsItsLoadAndFreesTheConnection()
+        ' A stored call with no date cannot be read into a call.
+        Db.Scalar(mDb, "INSERT INTO DATA_BOMGiaoDichDienThoai (Parent, ChuGoi) VALUES (81, '219')")
+        Dim ID = CInt(Db.Scalar(mDb, "SELECT MAX(ID) FROM DATA_BOMGiaoDichDienThoai"))
+        Dim titles As New List(Of String)
+        Dim close As Action(Of Form) = Sub(f)
+                                           titles.Add(f.Text)
+                                           f.Close()
+                                       End Sub
+        Try
+            Dim col As New BOMColGiaoDichDienThoai With {.DBWork = mDb, .Title = "List"}
+            Using d As New Dialogs(close, close)
+                Assert.False(New BOMGiaoDichDienThoai With {.ID = ID, .DBWork = mDb, .Title = "Calls"}.Load())
+                Assert.Equal(ID, CInt(Db.Scalar(mDb, "SELECT ID FROM DATA_BOMGiaoDichDienThoai WHERE ID = @p0", ID)))
+                Assert.False(col.LoadByParent(81))
+                Assert.Empty(d.Leftovers)
+            End Using
+            Assert.Equal(0, col.Count)
+            Assert.Equal({"Calls", "List"}, titles)
+        Finally
+            Db.Scalar(Db.Open(), "DELETE FROM DATA_BOMGiaoDichDienThoai WHERE ID = @p0", ID)
+        End Try
     End Sub
 
 End Class

@@ -44,6 +44,15 @@ Public Class ListTests
     End Sub
 
     <Fact>
+    Public Sub DeleteOfUnsavedCallsEmptiesTheList()
+        Dim col As New BOMColGiaoDichDienThoai
+        col.Add(NewCall("101", 1000))
+        col.Add(NewCall("102", 2000))
+        Assert.True(col.Delete(True))
+        Assert.Equal(0, col.Count)
+    End Sub
+
+    <Fact>
     Public Sub TongSoTienSumsTheCharges()
         Dim col As New BOMColGiaoDichDienThoai
         Assert.Equal(0.0, col.TongSoTien())
