@@ -407,10 +407,10 @@ Public Class BOMGiaoDichDienThoai
             mvarBiGoi = txtBiGoi.Text.Trim
             mvarThoiGianGoi = txtThoiGianGoi.Text.Trim
             mvarTrungKe = txtTrungKe.Text.Trim
-            mvarTien = CDbl(If(txtTien.Text.Trim <> "", CDbl(txtTien.Text.Trim), 0))
-            mvarKieuCuoc = CInt(If(txtKieuCuoc.Text.Trim <> "", CInt(txtKieuCuoc.Text.Trim), 0))
+            mvarTien = If(txtTien.Text.Trim <> "", CDbl(txtTien.Text.Trim), 0)
+            mvarKieuCuoc = If(txtKieuCuoc.Text.Trim <> "", CInt(txtKieuCuoc.Text.Trim), 0)
             mvarBuuCucDen = txtBuuCucDen.Text.Trim
-            mvarCapDo = CInt(If(txtCapDo.Text.Trim <> "", CInt(txtCapDo.Text.Trim), 0))
+            mvarCapDo = If(txtCapDo.Text.Trim <> "", CInt(txtCapDo.Text.Trim), 0)
             ' TGTN is always set to the current time here; the text in txtTGTN is never read back.
             mvarTGTN = Now
             Return True
@@ -481,8 +481,8 @@ Public Class BOMGiaoDichDienThoai
             myReader.Close()
             ' The user object is given this object's connection and IO method, so its Load reads
             ' from the same database as this record.
-            CType(mvarNguoiDung, BNHBaseDataClass).DBWork = DBWork
-            CType(mvarNguoiDung, BNHBaseDataClass).DataIOMethod = DataIOMethod
+            mvarNguoiDung.DBWork = DBWork
+            mvarNguoiDung.DataIOMethod = DataIOMethod
             mvarNguoiDung.Load()
             Return True
         Catch ex As Exception
@@ -579,7 +579,6 @@ Public Class BOMGiaoDichDienThoai
         strSQL = TableName & "_Insert"
         DBComm.CommandText = strSQL
         DBComm.Parameters.Add("@mvarID", mvarID).Direction = ParameterDirection.InputOutput
-        bNewRecord = True
         DBComm.Connection = DBWork
         DBComm.CommandType = CommandType.StoredProcedure
         DBComm.Parameters.Add("@mvarParent", mvarParent)
@@ -609,8 +608,8 @@ Public Class BOMGiaoDichDienThoai
             ' filed under the user in mvarNguoiDung.
             If mvarIsSpyAction Then
                 Dim oAction As New BSTheoDoiHanhDong
-                CType(oAction, BNHBaseDataClass).DBWork = DBWork
-                CType(oAction, BNHBaseDataClass).DataIOMethod = DataIOMethod
+                oAction.DBWork = DBWork
+                oAction.DataIOMethod = DataIOMethod
                 oAction.Parent = mvarNguoiDung
                 oAction.ObjectID = mvarID
                 If bNewRecord Then
@@ -950,7 +949,6 @@ Public Class BOMGiaoDichDienThoai
         If mvarID = 0 Then
             Return True
         End If
-        DBComm = New SqlCommand
         DBComm.CommandText = TableName & "_Delete"
         DBComm.Connection = DBWork
         DBComm.CommandType = CommandType.StoredProcedure
@@ -969,7 +967,6 @@ Public Class BOMGiaoDichDienThoai
         If mvarID = 0 Then
             Return True
         End If
-        DBComm = New OleDbCommand
         DBComm.CommandText = TableName & "_Delete"
         DBComm.Connection = ACCWork
         DBComm.CommandType = CommandType.StoredProcedure
@@ -989,7 +986,6 @@ Public Class BOMGiaoDichDienThoai
         If mvarID = 0 Then
             Return True
         End If
-        DBComm = New SqlCommand
         ' Deletes every row whose parent is mvarParent, not just this record. The call is skipped
         ' when this object's ID is 0.
         DBComm.CommandText = TableName & "_Delete_ByParent"
@@ -1010,7 +1006,6 @@ Public Class BOMGiaoDichDienThoai
         If mvarID = 0 Then
             Return True
         End If
-        DBComm = New OleDbCommand
         DBComm.CommandText = TableName & "_Delete_ByParent"
         DBComm.Connection = ACCWork
         DBComm.CommandType = CommandType.StoredProcedure
