@@ -270,7 +270,7 @@ Public Class BOMGiaoDichDienThoai
     ''' Opens the edit form modally for this object and returns True only when the form closes with
     ''' OK. Any exception shows a message and returns False.
     ''' </summary>
-    Overridable Function Show(Optional ByRef frmCaption As [String] = "", Optional ByRef mObjLogin As BSNguoiDung = Nothing) As Boolean
+    Overridable Function Show(Optional ByRef frmCaption As String = "", Optional ByRef mObjLogin As BSNguoiDung = Nothing) As Boolean
         Dim mForm = New frmGiaoDichDienThoai()
         Try
             With mForm
@@ -301,7 +301,7 @@ Public Class BOMGiaoDichDienThoai
         End Try
     End Function
 
-#Region "Link obeject with VB Form"
+#Region "Link object with VB Form"
 
 #Region "Show Variables to Form"
 
@@ -423,13 +423,13 @@ Public Class BOMGiaoDichDienThoai
 
 #End Region
 
-#Region "Get/Load Object With SQL 20000/Access"
+#Region "Get/Load Object With SQL Server/Access"
 
     ''
     ' Get record from database
     '
     ' Parameters:
-    '     [out] SqlDataReader
+    '     [out] OleDbDataReader
     '
     ' Returns:
     '     Boolean.
@@ -561,7 +561,7 @@ Public Class BOMGiaoDichDienThoai
 
 #End Region
 
-#Region "Insert/Update Object To SQL 20000/Access"
+#Region "Insert/Update Object To SQL Server/Access"
 
     ''
     ' Insert new record from database
