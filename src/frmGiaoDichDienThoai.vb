@@ -72,12 +72,6 @@ Friend Class frmGiaoDichDienThoai
    Private Function CheckValid() As Boolean
       Dim sMsg As String
       Try
-      Catch ex As Exception
-         MessageBox.Show(ex.Message.ToString(), Me.mObject.Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
-         Return False
-      End Try
-
-      Try
          If txtNgayThang.Text.Trim <> "" Then
             ' Assigning the text to a Date forces the conversion, which throws on unreadable text;
             ' the value itself is discarded.
@@ -227,10 +221,9 @@ NhacNho:
    Public Sub Combo_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboNguoiDung.SelectedIndexChanged
       Try
          ' Only cboNguoiDung is wired to this handler, but any sender still enables OK.
-         Select Case sender Is Me.cboNguoiDung
-            Case True
-               Me.mvarObjCurrent.NguoiDung = Me.cboNguoiDung.SelectedItem
-         End Select
+         If sender Is Me.cboNguoiDung Then
+            Me.mvarObjCurrent.NguoiDung = Me.cboNguoiDung.SelectedItem
+         End If
          cmdOk.Enabled = True
       Catch ex As Exception
          MessageBox.Show(ex.Message.ToString(), Me.mObject.Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
